@@ -495,8 +495,8 @@ Public Class GNISExtractData
             Dim oraclePropSet As IPropertySet = New PropertySetClass
 
             With oraclePropSet
-                .SetProperty("Server", REGION_HOST)
-                .SetProperty("Instance", REGION_PORT)
+                .SetProperty("Server", GNIS_DB_HOST)
+                .SetProperty("Instance", GNIS_DB_PORT)
                 .SetProperty("user", GNIS_DB_USER)
                 .SetProperty("password", GNIS_DB_PASS)
                 .SetProperty("version", "sde.DEFAULT")
