@@ -1,7 +1,8 @@
 -- Stand-in for the SDE geodatabase: schema webgen with the region layer and the two hydro layers,
 -- the two reader roles, and a small made-up sample (the boxes and names are not real HUC-2
 -- regions or GNIS features). Region 05 has more than 10 points, region 01 has no lines, and one
--- line crosses from region 05 into region 02; a point and a line lie outside every region.
+-- line crosses from region 05 into region 02; a point and a line lie outside every region, and a
+-- point in region 01 has no county.
 CREATE EXTENSION postgis;
 CREATE SCHEMA webgen;
 CREATE ROLE region_reader LOGIN;
@@ -61,8 +62,8 @@ FROM generate_series(1, 12) AS n;
 
 INSERT INTO webgen.hydro_point_sde VALUES
     (13, 1013, 'Birch Pond', 'Lake', 'MA', 'Worcester', 42.5, -71.5, 'LakePond', DATE '2026-01-15', ST_SetSRID(ST_MakePoint(-71.5, 42.5), 4269)),
-    (14, 1014, 'Heron Lake', 'Lake', 'ME', 'Kennebec', 44, -70, 'LakePond', DATE '2026-01-15', ST_SetSRID(ST_MakePoint(-70, 44), 4269)),
-    (15, 1015, 'Cedar Falls', 'Falls', 'MD', NULL, 39, -76, NULL, DATE '2026-01-15', ST_SetSRID(ST_MakePoint(-76, 39), 4269)),
+    (14, 1014, 'Heron Lake', 'Lake', 'ME', NULL, 44, -70, NULL, DATE '2026-01-15', ST_SetSRID(ST_MakePoint(-70, 44), 4269)),
+    (15, 1015, 'Cedar Falls', 'Falls', 'MD', 'Howard', 39, -76, 'Waterfall', DATE '2026-01-15', ST_SetSRID(ST_MakePoint(-76, 39), 4269)),
     (16, 1016, 'Dry Spring', 'Spring', 'TX', 'Brewster', 30, -100, 'SpringSeep', DATE '2026-01-15', ST_SetSRID(ST_MakePoint(-100, 30), 4269));
 
 INSERT INTO webgen.hydro_line_sde VALUES

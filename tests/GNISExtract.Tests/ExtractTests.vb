@@ -62,7 +62,10 @@ Public Class ExtractTests
     Public Sub RegionWithoutLinesIsListedAndGetsNoLineFile()
         m_data.GnisExtractData("01 - New England", "01")
 
-        Assert.That(Ids(Read("GNISR01pt")), [Is].EquivalentTo({1013, 1014}))
+        Dim points As Feature() = Read("GNISR01pt")
+        Assert.That(Ids(points), [Is].EquivalentTo({1013, 1014}))
+        ' A NULL in the source leaves the field empty.
+        Assert.That(points.Single(Function(f) CInt(f.Attributes("FEATURE_ID")) = 1014).Attributes("COUNTY_NAM"), [Is].Null)
         Assert.That(m_data.noFeatureList, [Is].EqualTo({"01 - New England (Line)"}))
         Assert.That(File.Exists(Path.Combine(m_folder, "GNISR01line.shp")), [Is].False)
     End Sub
