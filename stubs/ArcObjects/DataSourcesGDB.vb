@@ -173,8 +173,8 @@ Namespace ESRI.ArcGIS.DataSourcesGDB
                     For i As Integer = 0 To reader.FieldCount - 1
                         feature.Value(i) = reader.GetValue(i)
                     Next
-                    If m_shapeIndex >= 0 AndAlso Not reader.IsDBNull(m_shapeIndex) Then
-                        feature.Shape = New ShapeGeometry(New WKBReader().Read(DirectCast(reader.GetValue(m_shapeIndex), Byte())), m_spatialReference)
+                    If m_shapeIndex >= 0 AndAlso feature.Value(m_shapeIndex) IsNot DBNull.Value Then
+                        feature.Shape = New ShapeGeometry(New WKBReader().Read(DirectCast(feature.Value(m_shapeIndex), Byte())), m_spatialReference)
                         feature.Value(m_shapeIndex) = feature.Shape
                     End If
                     features.Enqueue(feature)
