@@ -354,7 +354,7 @@ Public Class GNISExtractData
 
                     'Update Line_Len Values
                 ElseIf UCase(targFieldName) = "LINE.LEN" Then
-                    If srcFeature.Value(srcFeature.Fields.FindField("LINE_LEN")) IsNot DBNull.Value Then
+                    If srcFeature.Value(srcFeature.Fields.FindField("LINE.LEN")) IsNot DBNull.Value Then
                         featureBuffer.Value(featureBuffer.Fields.FindField("LINE_LEN")) = srcFeature.Value(srcFeature.Fields.FindField("LINE.LEN"))
                     End If
 

@@ -1,5 +1,6 @@
 ' Stand-in for ESRI ArcObjects (ArcGIS Engine), namespace DataSourcesFile: shapefiles in a folder,
-' written with NetTopologySuite.IO.Esri.Shapefile. dBASE field names are cut to 10 characters.
+' written with NetTopologySuite.IO.Esri.Shapefile. dBASE field names are cut to 10 characters, and
+' a dot in them becomes an underscore.
 Imports System.IO
 Imports ESRI.ArcGIS.esriSystem
 Imports ESRI.ArcGIS.Geodatabase
@@ -57,14 +58,14 @@ Namespace ESRI.ArcGIS.DataSourcesFile
         Private ReadOnly m_shapeType As ShapeType
         Private ReadOnly m_projection As String
 
-        ' The class's own fields hold the names cut to 10 characters; the shape field gives the
+        ' The class's own fields hold the names in dBASE form; the shape field gives the
         ' shape type and the .prj.
         Friend Sub New(ByVal path As String, ByVal fields As IFields, ByVal shapeFieldName As String)
             m_path = path
             m_shapeFieldName = shapeFieldName
             For i As Integer = 0 To fields.FieldCount - 1
                 Dim source As Field = DirectCast(fields.Field(i), Field)
-                m_fields.AddField(New Field With {.Name = Left(source.Name, 10), .Type = source.Type, .Length = source.Length, .GeometryDef = source.GeometryDef})
+                m_fields.AddField(New Field With {.Name = Left(source.Name.Replace("."c, "_"c), 10), .Type = source.Type, .Length = source.Length, .GeometryDef = source.GeometryDef})
                 If source.Type = esriFieldType.esriFieldTypeGeometry Then
                     Dim definition As GeometryDef = DirectCast(source.GeometryDef, GeometryDef)
                     m_shapeType = If(definition.GeometryType = esriGeometryType.esriGeometryPoint, ShapeType.Point, ShapeType.PolyLine)

@@ -44,7 +44,8 @@ CREATE TABLE webgen.hydro_line_sde (
     sequence smallint,
     build_date date,
     shape geometry(LineString, 4269),
-    "shape.len" double precision GENERATED ALWAYS AS (ST_Length(shape)) STORED
+    "shape.len" double precision GENERATED ALWAYS AS (ST_Length(shape)) STORED,
+    "line.len" double precision GENERATED ALWAYS AS (ST_Length(shape)) STORED
 );
 
 GRANT SELECT ON webgen.region TO region_reader;

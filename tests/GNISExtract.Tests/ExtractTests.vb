@@ -49,6 +49,7 @@ Public Class ExtractTests
         Dim border As Feature = lines.Single(Function(f) CInt(f.Attributes("FEATURE_ID")) = 2003)
         Assert.That(border.Geometry.Length, [Is].EqualTo(2.0))
         Assert.That(border.Attributes("SHAPE_LEN"), [Is].EqualTo(2.0))
+        Assert.That(border.Attributes("LINE_LEN"), [Is].EqualTo(2.0))
         Assert.That(border.Attributes("SOURCE_LON"), [Is].EqualTo(-81.0))
         Assert.That(border.Attributes("SEQUENCE"), [Is].EqualTo(2))
         Assert.That(m_data.noFeatureList, [Is].Empty)
