@@ -433,10 +433,11 @@ Public Class GNISExtractData
 
         'Loop through the Files
         For Each fileName In regionCode
-            ' Every file in the top level of the output folder whose path contains the region id
-            ' is deleted. This covers each sidecar file (.shp, .dbf, .shx and others) of
-            ' GNISR<id>pt and GNISR<id>line.
-            If fileName.Contains(regionID) Then
+            ' Every file in the top level of the output folder named GNISR<id>pt or GNISR<id>line
+            ' before its first dot is deleted. This covers each sidecar file (.shp, .dbf, .shx and
+            ' others) of the region's two shapefiles.
+            Dim baseName As String = Path.GetFileName(fileName).Split("."c)(0)
+            If baseName = "GNISR" & regionID & "pt" Or baseName = "GNISR" & regionID & "line" Then
                 'If the file region id matches the selected region then delete
                 System.IO.File.Delete(fileName)
             End If

@@ -4,7 +4,7 @@ Imports NetTopologySuite.IO.Esri
 Imports NUnit.Framework
 
 ' Behind the licence: GnisExtractData as StartExtractData calls it for each selected region, into a
-' new folder whose path holds no region id.
+' new folder.
 Public Class ExtractTests
 
     Private m_folder As String
@@ -30,6 +30,9 @@ Public Class ExtractTests
 
     <Test>
     Public Sub RegionPointsAndLinesAreWrittenAndReplaced()
+        ' Another file whose name holds the region id stays.
+        Dim survey As String = Path.Combine(m_folder, "survey2005.txt")
+        File.WriteAllText(survey, "")
         m_data.GnisExtractData("05 - Ohio", "05")
 
         Dim points As Feature() = Read("GNISR05pt")
@@ -57,6 +60,7 @@ Public Class ExtractTests
         m_data.GnisExtractData("05 - Ohio", "05")
         Assert.That(Read("GNISR05pt").Length, [Is].EqualTo(12))
         Assert.That(Read("GNISR05line").Length, [Is].EqualTo(3))
+        Assert.That(File.Exists(survey))
     End Sub
 
     <Test>
