@@ -146,9 +146,11 @@ Public Class GNISExtractData
                 End If
 
                 ' A layer with no features in the region creates no shapefile. It is recorded as
-                ' "selection (Point)" or "selection (Line)" instead.
+                ' "selection (Point)" or "selection (Line)" instead, and its search cursor is
+                ' released.
                 If featLength = 0 Then
                     noFeatureList.Add(listboxSel & " (" & aliasName & ")")
+                    System.Runtime.InteropServices.Marshal.ReleaseComObject(featCursor)
                 Else
                     outPutFClass = CreateOutputFeatClass(fClass, regionId, outFields)
                     ' Passing True asks for a buffered insert cursor, so rows reach the shapefile
@@ -192,14 +194,13 @@ Public Class GNISExtractData
 
                         'Write the features from the buffer to the shapefile.
                         m_currentSubFuncName = "ExportHydroData"
-                        ' An insert that throws drops only that feature, and the loop goes on.
-                        ' count still advances, so progress stays tied to featLength.
+                        ' An insert that throws ends the export, and the error is reported.
                         Try
 
                             outCursor.InsertFeature(outputFeatBuff)
 
                         Catch ex As Exception
-
+                            Throw
                         End Try
 
                         feature = featCursor.NextFeature
