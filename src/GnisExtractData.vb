@@ -509,8 +509,8 @@ Public Class GNISExtractData
             Dim sFeaWorkspace As IFeatureWorkspace = DirectCast(sWorkspaceFactory.Open(oraclePropSet, 0), IFeatureWorkspace)
 
             'Open Webgen Hydro Layers
-            m_hydroLineFClass = sFeaWorkspace.OpenFeatureClass("WEBGEN." & HYDRO_LINE_LAYER_NAME)
-            m_hydroPointFClass = sFeaWorkspace.OpenFeatureClass("WEBGEN." & HYDRO_POINT_LAYER_NAME)
+            m_hydroLineFClass = sFeaWorkspace.OpenFeatureClass(GNIS_DB_SCHEMA_OWNER & "." & HYDRO_LINE_LAYER_NAME)
+            m_hydroPointFClass = sFeaWorkspace.OpenFeatureClass(GNIS_DB_SCHEMA_OWNER & "." & HYDRO_POINT_LAYER_NAME)
 
         Catch ex As Exception
             Throw New Exception(ex.Message)

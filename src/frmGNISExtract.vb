@@ -14,7 +14,7 @@ Public Class frmGNISExtract
    Private Sub GNISExtract_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
       Try
          m_gnisExtractData.StartGnisExtractFormLoad()
-         tbxOutputLoc.Text = "c:\data\gnisdata"
+         tbxOutputLoc.Text = DEFAULT_OUTPUT_LOC
       Catch ex As Exception
          MessageBox.Show("Initialization Error - " & ex.Message, "Application Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
          ' Any failure during setup closes the form.
