@@ -109,7 +109,7 @@ Public Class GNISExtractData
             featCol.Add(HYDRO_LINE_LAYER_NAME)
 
             'Loop through the Hydro Feature Classes
-            For Each fClass In featCol
+            For Each layerName In featCol
 
                 'Initialize Objects
                 Dim outPutFClass As IFeatureClass
@@ -126,14 +126,14 @@ Public Class GNISExtractData
 
                 Dim feature As IFeature
                 'Define Spatial Filter
-                spatialFilter = BuildSpatialFilter(regionId, fClass)
+                spatialFilter = BuildSpatialFilter(regionId, layerName)
 
                 ' Reset after BuildSpatialFilter changed it, so the error prefix names this
                 ' routine.
                 m_currentSubFuncName = "ExportHydroData"
 
                 'Process Hydro Point
-                If fClass = HYDRO_POINT_LAYER_NAME Then
+                If layerName = HYDRO_POINT_LAYER_NAME Then
                     featLength = m_hydroPointFClass.FeatureCount(spatialFilter)
                     featCursor = m_hydroPointFClass.Search(spatialFilter, False)
                     aliasName = "Point"
@@ -152,7 +152,7 @@ Public Class GNISExtractData
                     noFeatureList.Add(listboxSel & " (" & aliasName & ")")
                     System.Runtime.InteropServices.Marshal.ReleaseComObject(featCursor)
                 Else
-                    outPutFClass = CreateOutputFeatClass(fClass, regionId, outFields)
+                    outPutFClass = CreateOutputFeatClass(layerName, regionId, outFields)
                     ' Passing True asks for a buffered insert cursor, so rows reach the shapefile
                     ' on Flush. That is why the loop flushes every 10000 features and once more
                     ' after the last one.
@@ -424,16 +424,16 @@ Public Class GNISExtractData
         'Initialize Variables
         Dim regionDirectory As String
         Dim fileName As String
-        Dim regionCode As String()
+        Dim outputFiles As String()
 
         'Get Region Directories
         regionDirectory = frmGNISExtract.tbxOutputLoc.Text
         ' GetFiles throws if the folder typed on the form does not exist, so the export fails
         ' before any extraction starts.
-        regionCode = Directory.GetFiles(regionDirectory)
+        outputFiles = Directory.GetFiles(regionDirectory)
 
         'Loop through the Files
-        For Each fileName In regionCode
+        For Each fileName In outputFiles
             ' Every file in the top level of the output folder named GNISR<id>pt or GNISR<id>line
             ' before its first dot is deleted. This covers each sidecar file (.shp, .dbf, .shx and
             ' others) of the region's two shapefiles.
@@ -521,8 +521,8 @@ Public Class GNISExtractData
     Private Function BuildSpatialFilter(ByVal id As String, ByVal layerName As String) As ISpatialFilter
 
         'Builds a Spatial Filter Based on the Selected Region
-        Dim townFCursor As IFeatureCursor
-        Dim townFeature As IFeature
+        Dim regionFCursor As IFeatureCursor
+        Dim regionFeature As IFeature
         Dim queryFilter As IQueryFilter
         Dim spatialFilter As ISpatialFilter
 
@@ -534,10 +534,10 @@ Public Class GNISExtractData
 
         'Select the Current Region Based on the Selected Index
         queryFilter.WhereClause = "HUC_2 = '" & Replace(id, "'", "''") & "'"
-        townFCursor = m_regionFClass.Search(queryFilter, False)
+        regionFCursor = m_regionFClass.Search(queryFilter, False)
 
         'Get the Region Feature
-        townFeature = townFCursor.NextFeature
+        regionFeature = regionFCursor.NextFeature
 
         'Build a Spatial Filter on the Selected Region
         spatialFilter = New SpatialFilterClass
@@ -555,10 +555,10 @@ Public Class GNISExtractData
         ' Assigning SpatialReference only labels the boundary with the hydro layer's reference. It
         ' does not call Project, so the region coordinates are taken as already being in that
         ' system.
-        townFeature.Shape.SpatialReference = outSR
+        regionFeature.Shape.SpatialReference = outSR
 
         With spatialFilter
-            .Geometry = townFeature.Shape
+            .Geometry = regionFeature.Shape
             .GeometryField = "Shape"
             ' Intersects selects whole features that touch the boundary. The shape is copied
             ' unchanged at insert, so a line crossing the region edge is written in full.

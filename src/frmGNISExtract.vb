@@ -49,7 +49,7 @@ Public Class frmGNISExtract
             Throw New Exception("No ESRI License Available")
          End If
 
-         Dim fileName As String
+         Dim message As String
          Dim regionID As String
          Dim index As Integer
          Cursor = Cursors.WaitCursor
@@ -64,12 +64,12 @@ Public Class frmGNISExtract
             m_gnisExtractData.GnisExtractData(item, regionID)
          Next
          If m_gnisExtractData.noFeatureList.Count > 0 Then
-            fileName = String.Empty
+            message = String.Empty
             For ndx As Integer = 0 To m_gnisExtractData.noFeatureList.Count - 1
-               fileName = fileName & m_gnisExtractData.noFeatureList(ndx) & vbCrLf
+               message = message & m_gnisExtractData.noFeatureList(ndx) & vbCrLf
             Next
-            fileName = "No Features Found For:" & vbCrLf & fileName
-            MessageBox.Show(fileName, "No Data ", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            message = "No Features Found For:" & vbCrLf & message
+            MessageBox.Show(message, "No Data ", MessageBoxButtons.OK, MessageBoxIcon.Information)
          Else
             MessageBox.Show("Data Extraction Completed", "All Done", MessageBoxButtons.OK, MessageBoxIcon.Information)
          End If
