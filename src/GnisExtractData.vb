@@ -195,13 +195,7 @@ Public Class GNISExtractData
                         'Write the features from the buffer to the shapefile.
                         m_currentSubFuncName = "ExportHydroData"
                         ' An insert that throws ends the export, and the error is reported.
-                        Try
-
-                            outCursor.InsertFeature(outputFeatBuff)
-
-                        Catch ex As Exception
-                            Throw
-                        End Try
+                        outCursor.InsertFeature(outputFeatBuff)
 
                         feature = featCursor.NextFeature
 
